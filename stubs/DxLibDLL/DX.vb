@@ -14,11 +14,10 @@ Public Class DX
     ''' Pad 1 read from the keyboard, bit 0 first: Down, Left, Right, Up, then PAD_INPUT_1 to 10.
     ''' </summary>
     Private Shared ReadOnly PadKeys As Keys() = {Keys.Down, Keys.Left, Keys.Right, Keys.Up, Keys.Z, Keys.X, Keys.C, Keys.A, Keys.S, Keys.D, Keys.Q, Keys.W, Keys.Escape, Keys.Space}
-    Private Shared ReadOnly vHeld As New HashSet(Of Keys)
     ''' <summary>
-    ''' Pad bits that a test holds down, read along with the keyboard.
+    ''' Keys held down in the window; a test may hold keys here itself.
     ''' </summary>
-    Public Shared TestPad As Integer
+    Public Shared ReadOnly Held As New HashSet(Of Keys)
 
     Private Shared vWindowMode As Integer = 1
     Private Shared vWindow As Form
@@ -42,6 +41,7 @@ Public Class DX
 
     Public Shared Function DxLib_Init() As Integer
         vWindow = New Form With {.KeyPreview = True, .BackColor = Color.Black}
+        vClosed = False
         If vWindowMode = 0 Then
             vWindow.FormBorderStyle = FormBorderStyle.None
             vWindow.Bounds = Screen.PrimaryScreen.Bounds
@@ -50,8 +50,8 @@ Public Class DX
             vWindow.MaximizeBox = False
             vWindow.ClientSize = vBack.Size
         End If
-        AddHandler vWindow.KeyDown, Sub(s, e) vHeld.Add(e.KeyCode)
-        AddHandler vWindow.KeyUp, Sub(s, e) vHeld.Remove(e.KeyCode)
+        AddHandler vWindow.KeyDown, Sub(s, e) Held.Add(e.KeyCode)
+        AddHandler vWindow.KeyUp, Sub(s, e) Held.Remove(e.KeyCode)
         AddHandler vWindow.FormClosed, Sub(s, e) vClosed = True
         vWindow.Show()
         vWindow.Activate()
@@ -94,13 +94,13 @@ Public Class DX
     End Function
 
     Public Shared Function CheckHitKey(pKey As Integer) As Integer
-        Return If(pKey = KEY_INPUT_ESCAPE AndAlso vHeld.Contains(Keys.Escape), 1, 0)
+        Return If(pKey = KEY_INPUT_ESCAPE AndAlso Held.Contains(Keys.Escape), 1, 0)
     End Function
 
     Public Shared Function GetJoypadInputState(pInputType As Integer) As Integer
-        Dim lState As Integer = TestPad
+        Dim lState As Integer
         For I As Integer = 0 To PadKeys.Length - 1
-            If vHeld.Contains(PadKeys(I)) Then lState = lState Or (1 << I)
+            If Held.Contains(PadKeys(I)) Then lState = lState Or (1 << I)
         Next
         Return lState
     End Function
@@ -198,7 +198,7 @@ Public Class DX
     End Function
 
     Public Shared Function DxLib_End() As Integer
-        If vWindow IsNot Nothing Then vWindow.Dispose()
+        If vWindow IsNot Nothing Then vWindow.Close()
         Return 0
     End Function
 
