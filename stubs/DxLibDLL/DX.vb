@@ -44,6 +44,7 @@ Public Class DX
         vClosed = False
         If vWindowMode = 0 Then
             vWindow.FormBorderStyle = FormBorderStyle.None
+            vWindow.StartPosition = FormStartPosition.Manual
             vWindow.Bounds = Screen.PrimaryScreen.Bounds
         Else
             vWindow.FormBorderStyle = FormBorderStyle.FixedSingle
