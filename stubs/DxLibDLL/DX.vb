@@ -172,13 +172,13 @@ Public Class DX
     End Function
 
     Public Shared Function PlaySoundMem(pHandle As Integer, pPlayType As Integer) As Integer
-        If pHandle <= 0 OrElse pHandle >= vSounds.Count Then Return -1
+        If Not IsSound(pHandle) Then Return -1
         vPlaying.Add(pHandle)
         Return 0
     End Function
 
     Public Shared Function StopSoundMem(pHandle As Integer) As Integer
-        If pHandle <= 0 OrElse pHandle >= vSounds.Count Then Return -1
+        If Not IsSound(pHandle) Then Return -1
         vPlaying.Remove(pHandle)
         Return 0
     End Function
@@ -187,7 +187,7 @@ Public Class DX
     ''' 1 while the sound plays, 0 once stopped, -1 for no such sound.
     ''' </summary>
     Public Shared Function CheckSoundMem(pHandle As Integer) As Integer
-        If pHandle <= 0 OrElse pHandle >= vSounds.Count Then Return -1
+        If Not IsSound(pHandle) Then Return -1
         Return If(vPlaying.Contains(pHandle), 1, 0)
     End Function
 
@@ -206,6 +206,10 @@ Public Class DX
     Private Shared Function Graph(pHandle As Integer) As Bitmap
         If pHandle <= 0 OrElse pHandle >= vGraphs.Count Then Return Nothing
         Return vGraphs(pHandle)
+    End Function
+
+    Private Shared Function IsSound(pHandle As Integer) As Boolean
+        Return pHandle > 0 AndAlso pHandle < vSounds.Count
     End Function
 
     Private Shared Function LocalPath(pPath As String) As String
