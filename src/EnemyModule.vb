@@ -106,10 +106,10 @@ Module EnemyModule
 
         Dim tID As Integer = EnemyID()
         If tID = -1 Then Exit Sub
-        ' Only stages 2 and 4 have a boss; any other stage adds none.
+        ' Only stages 2 and 3 have a boss; any other stage adds none.
         If StageModule.Stage = 2 Then
             oEnemy(tID) = New Enemy(2, 7, X, 0, 0, 0)
-        ElseIf StageModule.Stage = 4 Then
+        ElseIf StageModule.Stage = 3 Then
             oEnemy(tID) = New Enemy(2, 8, X, 0, 0, 0)
         End If
     End Sub

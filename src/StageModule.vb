@@ -45,7 +45,7 @@ Module StageModule
             End If
             ' On a boss stage, scrolling halts at 2100. VanishMain resumes it when a big explosion
             ' ends.
-            If vStageY = 2800 - 700 And (vStage = 2 Or vStage = 4) Then
+            If vStageY = 2800 - 700 And (vStage = 2 Or vStage = 3) Then
                 createBoss()
                 SetScrollFlag(DFALSE)
             End If

@@ -91,7 +91,7 @@ Public Class GameTests
     End Sub
 
     <Fact>
-    Public Sub ScrollBringsWavesMidBossesAndTheBossOfStageTwo()
+    Public Sub ScrollBringsWavesMidBossesAndTheBossesOfStagesTwoAndThree()
         For I As Integer = 1 To 99
             Scroll()
         Next
@@ -103,15 +103,18 @@ Public Class GameTests
         End While
         Assert.Equal(1, Enemies(1))
 
-        NextStage()
-        InitYPos()
-        While StageY() < 2100
-            ClearEnemy()
+        For lStage As Integer = 2 To 3
+            NextStage()
+            InitYPos()
+            SetScrollFlag(DTRUE)
+            While StageY() < 2100
+                ClearEnemy()
+                Scroll()
+            End While
+            Assert.Equal(1, Enemies(2))
             Scroll()
-        End While
-        Assert.Equal(1, Enemies(2))
-        Scroll()
-        Assert.Equal(2100, StageY())
+            Assert.Equal(2100, StageY())
+        Next
     End Sub
 
     <Fact>
