@@ -84,7 +84,7 @@ Module EnemyModule
                 End Select
 
                 ' Spawned at y 0 with type 0, which is one hit point.
-                oEnemy(tID) = New Enemy(0, PatternID, X, 0, Ctr, Attack)
+                oEnemy(tID) = New Enemy(0, PatternID, X, 0, Attack, Ctr)
 
 
             End If

@@ -133,16 +133,24 @@ Public Class GameTests
         Next
         Assert.Equal(0, Count(BalletsMax(), AddressOf BalletExists))
 
-        ' Enemies fire back when destroyed on the second loop only.
+        ' Stage 1 waves never fire back when destroyed; on the second loop, only some kinds do.
         createZako()
         DamageEnemy(0)
         Assert.Equal(0, Count(BalletsMax(), AddressOf BalletExists))
         NextStage()
         NextStage()
         NextStage()
-        createZako()
-        DamageEnemy(0)
-        Assert.Equal(1, Count(BalletsMax(), AddressOf BalletExists))
+        Dim lFiredBack As New HashSet(Of Integer)
+        For I As Integer = 1 To 60
+            ClearEnemy()
+            BalletClear()
+            createZako()
+            For lId As Integer = 0 To 2
+                DamageEnemy(lId)
+            Next
+            lFiredBack.Add(Count(BalletsMax(), AddressOf BalletExists))
+        Next
+        Assert.Equal({0, 3}, lFiredBack.OrderBy(Function(c) c))
     End Sub
 
     <Fact>
