@@ -121,7 +121,7 @@ Public Class Enemy
         End Select
 
         vTime = 0
-        Revise = 0
+        Revise = DFALSE
     End Sub
 
     ''' <summary>
@@ -131,7 +131,7 @@ Public Class Enemy
     Function Damage() As Boolean
         vHp -= 1
         If vHp <= 0 Then
-            If vCntAtk = 1 Then BalletModule.BalletMake(Me, 0, 0)
+            If vCntAtk = 1 Then BalletModule.BalletMake(Me, AIMING_SNIPE, 0)
             Return True
         End If
         Return False
@@ -145,7 +145,7 @@ Public Class Enemy
                 MoveSub_2()
             Case 4, 5
                 Move(vVX, vVY)
-                If (vPattern = 4 And vAttack = 1) AndAlso vTime = vAttackTime Then BalletModule.BalletMake(Me, 0, 0)
+                If (vPattern = 4 And vAttack = 1) AndAlso vTime = vAttackTime Then BalletModule.BalletMake(Me, AIMING_SNIPE, 0)
             Case 7, 8
                 MoveSub_Boss()
         End Select
@@ -156,7 +156,7 @@ Public Class Enemy
 
     Sub MoveSub_1()
         If vTime = vMoveTime Then
-            If vAttack = 1 Then BalletModule.BalletMake(Me, 0, 0)
+            If vAttack = 1 Then BalletModule.BalletMake(Me, AIMING_SNIPE, 0)
             vVX = -1 * vVX
         End If
         Move(vVX, vVY)
@@ -164,7 +164,7 @@ Public Class Enemy
 
     Sub MoveSub_2()
         If vTime = vMoveTime Then
-            If vPattern <> 6 Then BalletModule.BalletMake(Me, 0, 0)
+            If vPattern <> 6 Then BalletModule.BalletMake(Me, AIMING_SNIPE, 0)
             vVX = 0
             vVY = 0
         End If
@@ -208,8 +208,8 @@ Public Class Enemy
         Else
             If vTime Mod vAttackTime = 0 Then
                 ' Each volley, pattern 8 also makes one bullet at X and one 128 to the right.
-                BalletModule.BalletMake2(CInt(X), CInt(Y), 0, 0)
-                BalletModule.BalletMake2(CInt(X + 128), CInt(Y), 0, 0)
+                BalletModule.BalletMake2(CInt(X), CInt(Y), AIMING_SNIPE, 0)
+                BalletModule.BalletMake2(CInt(X + 128), CInt(Y), AIMING_SNIPE, 0)
                 Fire_nWay(5)
                 vAtkPtn = 1 - vAtkPtn
             End If
@@ -230,7 +230,7 @@ Public Class Enemy
 
         For Loop1 As Integer = 0 To pWay - 1
             Angle2 = Angle + AnglePts(Loop1)
-            BalletMake(Me, 1, Angle2)
+            BalletMake(Me, AIMING_ANGLE, Angle2)
         Next
     End Sub
 
@@ -247,7 +247,7 @@ Public Class Enemy
 
         For Loop1 As Integer = 0 To pWay - 1
             Angle2 = Angle + AnglePts(Loop1)
-            BalletMake(Me, 1, Angle2)
+            BalletMake(Me, AIMING_ANGLE, Angle2)
         Next
     End Sub
 
@@ -261,7 +261,7 @@ Public Class Enemy
 
         For Loop1 As Integer = 0 To 5
             Angle = a1 - AnglePts * Loop1
-            BalletMake2(pX, pY, 1, Angle)
+            BalletMake2(pX, pY, AIMING_ANGLE, Angle)
         Next
     End Sub
 

@@ -119,7 +119,7 @@ Module EnemyModule
     End Sub
 
     Sub ClearEnemy()
-        For Loop1 As Integer = 0 To 49
+        For Loop1 As Integer = 0 To ENEMY_MAX
             EraseEnemy(Loop1)
         Next
     End Sub
@@ -129,7 +129,7 @@ Module EnemyModule
             If EnemyExists(Loop1) Then
                 oEnemy(Loop1).MoveMain()
                 ' Class 2 bosses stay even when Out is 1.
-                If oEnemy(Loop1).Out = 1 AndAlso oEnemy(Loop1).EClass <> 2 Then EraseEnemy(Loop1)
+                If oEnemy(Loop1).Out = DTRUE AndAlso oEnemy(Loop1).EClass <> 2 Then EraseEnemy(Loop1)
             End If
         Next
     End Sub
@@ -180,7 +180,7 @@ Module EnemyModule
     Sub DamageEnemy(ByVal pId As Integer)
         If EnemyExists(pId) Then
             If oEnemy(pId).Damage Then
-                SoundModule.PlaySE(1)
+                SoundModule.PlaySE(SE_BOMB)
                 ' Points and position are read before EraseEnemy. After erasure, EnemyX returns -1
                 ' and EnemyPts has no enemy to read.
                 ScoreModule.GainScore(EnemyPts(pId))

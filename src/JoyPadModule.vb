@@ -55,7 +55,7 @@ Module JoyPadModule
         Next
 
 
-        If (state And 8192) <> 0 Then
+        If (state And DxLibDLL.DX.PAD_INPUT_10) <> 0 Then
             PadInfo.Start = 1
         Else
             PadInfo.Start = 0

@@ -12,7 +12,7 @@ Public Class Vanish
         MyBase.Y() = pY
         vIndex = 0
         vCnt = 0
-        fErase = 0
+        fErase = DFALSE
     End Sub
 
     ''' <summary>
