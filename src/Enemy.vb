@@ -71,7 +71,7 @@ Public Class Enemy
                 ' each axis separately, so a 45 degree heading gives 2.12, rounded to 2, on both
                 ' axes rather than a full speed of 3.
                 Dim tx As Integer = 192 + DxLibDLL.DX.GetRand(256)
-                Dim ty As Integer = CInt(230 + DxLibDLL.DX.GetRand(20))
+                Dim ty As Integer = 230 + DxLibDLL.DX.GetRand(20)
                 vMoveTime = 80 + DxLibDLL.DX.GetRand(40)
                 vStayTime = 30
                 Dim pAngle As Double = ShotAtan2(X + Width / 2, Y + Height / 2, tx, ty)
@@ -82,7 +82,7 @@ Public Class Enemy
                 vMoveTime = 80 + DxLibDLL.DX.GetRand(40)
                 vStayTime = 0
                 Dim tx As Integer = 192 + DxLibDLL.DX.GetRand(256)
-                Dim ty As Integer = CInt(150 + DxLibDLL.DX.GetRand(20))
+                Dim ty As Integer = 150 + DxLibDLL.DX.GetRand(20)
                 Dim pAngle As Double = ShotAtan2(X + Width / 2, Y + Height / 2, tx, ty)
                 vVX = CInt(Math.Cos(pAngle) * SPEED)
                 vVY = CInt(Math.Sin(pAngle) * SPEED)
@@ -103,7 +103,7 @@ Public Class Enemy
                 vPts = 50
             Case 6
                 Dim tx As Integer = 192 + DxLibDLL.DX.GetRand(256)
-                Dim ty As Integer = CInt(230 + DxLibDLL.DX.GetRand(20))
+                Dim ty As Integer = 230 + DxLibDLL.DX.GetRand(20)
                 vMoveTime = 50 + DxLibDLL.DX.GetRand(20)
                 vStayTime = 60
                 Dim pAngle As Double = ShotAtan2(X + Width / 2, Y + Height / 2, tx, ty)
@@ -181,7 +181,7 @@ Public Class Enemy
             Dim cx As Integer = CInt(X + Width / 2)
             Dim cy As Integer = CInt(Y + Height / 2)
             ' Leaves toward y 0 at a random x from 192 to 448.
-            Dim tx As Integer = CInt(192 + DxLibDLL.DX.GetRand(256))
+            Dim tx As Integer = 192 + DxLibDLL.DX.GetRand(256)
             Dim ty As Integer = 0
             Dim pAngle As Double = ShotAtan2(cx, cy, tx, ty)
             vVX = CInt(Math.Cos(pAngle) * SPEED)
@@ -252,15 +252,13 @@ Public Class Enemy
     End Sub
 
     Sub Fire_nWayPoint_A(ByVal pX As Integer, ByVal pY As Integer, ByVal pWay As Integer, ByVal pAnglePts As Double)
-        Dim AnglePts As Double = pAnglePts
-        Dim WayMax As Integer = pWay
         ' a1 is the first angle of an evenly spaced fan centred on the aim. With pWay 6 and
         ' spacing 10, a1 is aim + 25 and the shots go at +25, +15, +5, -5, -15 and -25.
-        Dim a1 As Double = RadianToAngle(ShotAtan2P6(pX, pY)) + WayMax / 2 * AnglePts - AnglePts / 2
+        Dim a1 As Double = RadianToAngle(ShotAtan2P6(pX, pY)) + pWay / 2 * pAnglePts - pAnglePts / 2
         Dim Angle As Double
 
         For Loop1 As Integer = 0 To 5
-            Angle = a1 - AnglePts * Loop1
+            Angle = a1 - pAnglePts * Loop1
             BalletMake2(pX, pY, AIMING_ANGLE, Angle)
         Next
     End Sub

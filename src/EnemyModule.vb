@@ -35,7 +35,7 @@ Module EnemyModule
 
         ' There is one draw per call, so all three enemies in a wave share a kind. Pattern 0 or 1,
         ' and x, are still picked per enemy.
-        Rand = DxLibDLL.DX.GetRand(CInt(Rand2))
+        Rand = DxLibDLL.DX.GetRand(Rand2)
         For Cnt = 1 To 3
             tID = EnemyID()
             ' A full table skips only this enemy; the rest of the wave still tries.
@@ -46,39 +46,39 @@ Module EnemyModule
                     Case 0
                         If DxLibDLL.DX.GetRand(1) = 0 Then
                             PatternID = 0
-                            X = CInt(320 + DxLibDLL.DX.GetRand(120))
+                            X = 320 + DxLibDLL.DX.GetRand(120)
                         Else
                             PatternID = 1
-                            X = CInt(160 + DxLibDLL.DX.GetRand(160))
+                            X = 160 + DxLibDLL.DX.GetRand(160)
                         End If
                         Ctr = 0
                     Case 1
                         DxLibDLL.DX.GetRand(1)
                         PatternID = 2
-                        X = CInt(160 + DxLibDLL.DX.GetRand(280))
+                        X = 160 + DxLibDLL.DX.GetRand(280)
                         Ctr = 0
 
                     Case 2
                         PatternID = 4
-                        X = CInt(160 + DxLibDLL.DX.GetRand(280))
+                        X = 160 + DxLibDLL.DX.GetRand(280)
                     Case 3
                         PatternID = 3
-                        X = CInt(160 + DxLibDLL.DX.GetRand(280))
+                        X = 160 + DxLibDLL.DX.GetRand(280)
                     Case 4
                         PatternID = 5
-                        X = CInt(160 + DxLibDLL.DX.GetRand(280))
+                        X = 160 + DxLibDLL.DX.GetRand(280)
                     Case 5
                         If DxLibDLL.DX.GetRand(1) = 0 Then
                             PatternID = 0
-                            X = CInt(320 + DxLibDLL.DX.GetRand(120))
+                            X = 320 + DxLibDLL.DX.GetRand(120)
                         Else
                             PatternID = 1
-                            X = CInt(160 + DxLibDLL.DX.GetRand(160))
+                            X = 160 + DxLibDLL.DX.GetRand(160)
                         End If
                         Ctr = 1
                     Case 6
                         PatternID = 4
-                        X = CInt(160 + DxLibDLL.DX.GetRand(280))
+                        X = 160 + DxLibDLL.DX.GetRand(280)
                         Ctr = 1
 
                 End Select

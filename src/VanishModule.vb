@@ -12,13 +12,7 @@ Module VanishModule
     ''' Uses the player's top-left corner. It must run while the player still exists.
     ''' </summary>
     Public Sub MyVanishMake()
-        Dim lX As Integer
-        Dim lY As Integer
-
-        lX = P6X()
-        lY = P6Y()
-
-        oMyVanish = New Vanish(lX, lY)
+        oMyVanish = New Vanish(P6X(), P6Y())
     End Sub
 
     Public Sub VanishMake(pX As Integer, pY As Integer)
