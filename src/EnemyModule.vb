@@ -11,7 +11,7 @@ Module EnemyModule
         Dim PatternID As Integer
         Dim X As Integer
         Dim Rand As Integer
-        Dim Rand2 As Integer
+        Dim RandMax As Integer
         Dim Attack As Integer
         Dim Ctr As Integer
         Dim Cnt As Integer
@@ -21,21 +21,21 @@ Module EnemyModule
         If StageModule.GameLoop = 1 Then
             Select Case StageModule.Stage
                 Case 1
-                    Rand2 = 2
+                    RandMax = 2
                 Case 2
-                    Rand2 = 4
+                    RandMax = 4
                 Case 3
-                    Rand2 = 5
+                    RandMax = 5
             End Select
             Attack = 0
         Else
-            Rand2 = 6
+            RandMax = 6
             Attack = 1
         End If
 
         ' There is one draw per call, so all three enemies in a wave share a kind. Pattern 0 or 1,
         ' and x, are still picked per enemy.
-        Rand = DxLibDLL.DX.GetRand(Rand2)
+        Rand = DxLibDLL.DX.GetRand(RandMax)
         For Cnt = 1 To 3
             tID = EnemyID()
             ' A full table skips only this enemy; the rest of the wave still tries.

@@ -4,7 +4,7 @@
 Public Class P6
     Inherits Sprite
     Private vHP As Integer
-    Private vBrinkCnt As Integer
+    Private vBlinkCnt As Integer
 
     Sub New()
         ' Handle must be set first, because its setter fills in the Width and Height used on the
@@ -13,17 +13,17 @@ Public Class P6
         MyBase.X = SCREEN_X + SCREEN_W / 2 - MyBase.Width / 2
         MyBase.Y = SCREEN_Y + SCREEN_H - MyBase.Height
         vHP = 3
-        vBrinkCnt = 0
+        vBlinkCnt = 0
         MyBase.Revise = DTRUE
     End Sub
 
     Public Sub DrawEx()
-        If vBrinkCnt > 0 Then
+        If vBlinkCnt > 0 Then
             ' Drawn only on even counter values, so the sprite flickers every other frame.
-            If (vBrinkCnt Mod 2) = 0 Then
+            If (vBlinkCnt Mod 2) = 0 Then
                 MyBase.Draw()
             End If
-            vBrinkCnt = vBrinkCnt - 1
+            vBlinkCnt = vBlinkCnt - 1
         Else
             MyBase.Draw()
         End If
@@ -37,13 +37,13 @@ Public Class P6
         If vHP <= 0 Then
             Return DTRUE
         Else
-            vBrinkCnt = 60 * 1
+            vBlinkCnt = 60 * 1
             Return DFALSE
         End If
     End Function
 
     Public Function IsInvincible() As Boolean
-        If vBrinkCnt > 0 Then
+        If vBlinkCnt > 0 Then
             IsInvincible = DTRUE
         Else
             IsInvincible = DFALSE

@@ -9,7 +9,7 @@ Public Class Sprite
     Private fY As Double
     Private fW As Double
     Private fH As Double
-    Private fHosei As Integer
+    Private fRevise As Integer
     Private fOut As Integer
 
     Sub New()
@@ -28,28 +28,28 @@ Public Class Sprite
         fX = fX + pVX
         fY = fY + pVY
         If fX < SCREEN_X Then
-            If fHosei = DTRUE Then
+            If fRevise = DTRUE Then
                 fX = SCREEN_X
             Else
                 fOut = DTRUE
             End If
         End If
         If fX + fW > SCREEN_X + SCREEN_W Then
-            If fHosei = DTRUE Then
+            If fRevise = DTRUE Then
                 fX = SCREEN_X + SCREEN_W - fW
             Else
                 fOut = DTRUE
             End If
         End If
         If fY < SCREEN_Y Then
-            If fHosei = DTRUE Then
+            If fRevise = DTRUE Then
                 fY = SCREEN_Y
             Else
                 fOut = DTRUE
             End If
         End If
         If fY + fH > SCREEN_Y + SCREEN_H Then
-            If fHosei = DTRUE Then
+            If fRevise = DTRUE Then
                 fY = SCREEN_Y + SCREEN_H - fH
             Else
                 fOut = DTRUE
@@ -100,10 +100,10 @@ Public Class Sprite
 
     Public Property Revise()
         Get
-            Return fHosei
+            Return fRevise
         End Get
         Set(value)
-            fHosei = value
+            fRevise = value
         End Set
     End Property
 
